@@ -42,6 +42,29 @@ Partial Public Class Form3
 		List1.Items.Clear()
 	End Sub
 	
+	''' <summary>
+	''' Converts each queued file, in order, into the folder shown in Dir2 as name.Obj, as
+	''' Form1.command1_Click converts one. Stop All ends the batch.
+	''' </summary>
+	Private Sub Command3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+		Dim I
+		Me.Hide()
+		f2.Show()
+		For I = 0 To List1.Items.Count - 1
+			If stopallprocess Then Exit For
+			f1.Text1.Text = List1.Items.Item(I)
+			f1.Text2.Text = Dir2.Path & "\" & f1.KillFileExt(f1.Killdir(List1.Items.Item(I))) & ".Obj"
+			myThread = New Threading.Thread(AddressOf f1.ConvertObj)
+			myThread.Start()
+			Do While myThread.ThreadState <> System.Threading.ThreadState.Stopped
+				Application.DoEvents()
+			Loop
+		Next
+		stopallprocess = False
+		f2.Hide()
+		Me.Show()
+	End Sub
+
 	Private Sub Command6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command6.Click
 		f3.Hide()
 		f1.Show()

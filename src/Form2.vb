@@ -1,0 +1,30 @@
+Option Strict Off
+Option Explicit On
+Partial Public Class Form2
+	Public Sub New()
+		MyBase.New()
+		'This call is required by the Windows Form Designer.
+		InitializeComponent()
+	End Sub
+
+	''' <summary>
+	''' Stop ends the running conversion: ParentPart and SubPart check stopprocess once per line.
+	''' </summary>
+	Private Sub Command1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command1.Click
+		stopprocess = True
+	End Sub
+
+	''' <summary>
+	''' Stop All also ends a batch, which checks stopallprocess between files.
+	''' </summary>
+	Private Sub Command2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command2.Click
+		stopprocess = True
+		stopallprocess = True
+	End Sub
+
+	Private Sub Form2_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+		' Hiding instead of closing keeps the shared f2 instance alive so it can be shown again.
+		e.Cancel = 1
+		Me.Hide()
+	End Sub
+End Class
