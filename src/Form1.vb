@@ -438,6 +438,10 @@ Public Class Form1
                 FaceNumber = FaceNumber + 1
                 f2.Label7.Text = "Face #" + Str(FaceNumber)
                 f2.Label7.Refresh()
+                ValXWrite1 = Val(LineData(2)) : ValYWrite1 = Val(LineData(3)) : ValZWrite1 = Val(LineData(4))
+                ValXWrite2 = Val(LineData(5)) : ValYWrite2 = Val(LineData(6)) : ValZWrite2 = Val(LineData(7))
+                ValXWrite3 = Val(LineData(8)) : ValYWrite3 = Val(LineData(9)) : ValZWrite3 = Val(LineData(10))
+                ValXWrite4 = Val(LineData(11)) : ValYWrite4 = Val(LineData(12)) : ValZWrite4 = Val(LineData(13))
                 If Check1.Checked = Looper Then
                     RemoveBowtie1()
                 Else
@@ -461,18 +465,18 @@ Public Class Form1
 
                 ' Each face writes its own vertices, in the order x, -z, y, and no vertex is
                 ' shared between faces.
-                Writer.Write("v " & Val(LineData(2)))
-                Writer.Write(" " & (-(Val(LineData(4)))))
-                Writer.WriteLine(" " & Val(LineData(3)))
-                Writer.Write("v " & Val(LineData(5)))
-                Writer.Write(" " & (-(Val(LineData(7)))))
-                Writer.WriteLine(" " & Val(LineData(6)))
-                Writer.Write("v " & Val(LineData(8)))
-                Writer.Write(" " & (-(Val(LineData(10)))))
-                Writer.WriteLine(" " & Val(LineData(9)))
-                Writer.Write("v " & Val(LineData(11)))
-                Writer.Write(" " & (-(Val(LineData(13)))))
-                Writer.WriteLine(" " & Val(LineData(12)))
+                Writer.Write("v " & ValXWrite1 * ScaleVar)
+                Writer.Write(" " & (-ValZWrite1) * ScaleVar)
+                Writer.WriteLine(" " & ValYWrite1 * ScaleVar)
+                Writer.Write("v " & ValXWrite2 * ScaleVar)
+                Writer.Write(" " & (-ValZWrite2) * ScaleVar)
+                Writer.WriteLine(" " & ValYWrite2 * ScaleVar)
+                Writer.Write("v " & ValXWrite3 * ScaleVar)
+                Writer.Write(" " & (-ValZWrite3) * ScaleVar)
+                Writer.WriteLine(" " & ValYWrite3 * ScaleVar)
+                Writer.Write("v " & ValXWrite4 * ScaleVar)
+                Writer.Write(" " & (-ValZWrite4) * ScaleVar)
+                Writer.WriteLine(" " & ValYWrite4 * ScaleVar)
                 ' OBJ indices are 1-based and count every v line in the file. The first quad is
                 ' therefore f 1 2 3 4, and a triangle after it is f 5 6 7.
                 Writer.WriteLine("f " & Vorder & " " & (Vorder + 1) & " " & (Vorder + 2) & " " & (Vorder + 3))
@@ -493,15 +497,15 @@ Public Class Form1
                 End If
                 Writer.WriteLine("usemtl Ldraw" & LineData(1))
 
-                Writer.Write("v " & Val(LineData(2)))
-                Writer.Write(" " & (-(Val(LineData(4)))))
-                Writer.WriteLine(" " & Val(LineData(3)))
-                Writer.Write("v " & Val(LineData(5)))
-                Writer.Write(" " & (-(Val(LineData(7)))))
-                Writer.WriteLine(" " & Val(LineData(6)))
-                Writer.Write("v " & Val(LineData(8)))
-                Writer.Write(" " & (-(Val(LineData(10)))))
-                Writer.WriteLine(" " & Val(LineData(9)))
+                Writer.Write("v " & Val(LineData(2)) * ScaleVar)
+                Writer.Write(" " & (-(Val(LineData(4)))) * ScaleVar)
+                Writer.WriteLine(" " & Val(LineData(3)) * ScaleVar)
+                Writer.Write("v " & Val(LineData(5)) * ScaleVar)
+                Writer.Write(" " & (-(Val(LineData(7)))) * ScaleVar)
+                Writer.WriteLine(" " & Val(LineData(6)) * ScaleVar)
+                Writer.Write("v " & Val(LineData(8)) * ScaleVar)
+                Writer.Write(" " & (-(Val(LineData(10)))) * ScaleVar)
+                Writer.WriteLine(" " & Val(LineData(9)) * ScaleVar)
                 Writer.WriteLine("f " & Vorder & " " & (Vorder + 1) & " " & (Vorder + 2) & " ")
                 Vorder = Vorder + 3
             End If
@@ -524,7 +528,7 @@ Public Class Form1
                 ' With Ignoreerror checked, a part that cannot be found is skipped and writes no
                 ' faces.
                 If Filepath = "" Then
-                    If Not Ignoreerror.Checked Then GoTo MsgBoxerror
+                    If Not Ignoreerror.Checked Then Err.Raise(53)
                 Else
                     oReadArray(CurrentFile) = OpenText(Filepath)
                     ' The handler is turned off once the file is open, so errors from reading the
@@ -593,6 +597,10 @@ MsgBoxerror:
                 FaceNumber = FaceNumber + 1
                 f2.Label7.Text = "Face #" + Str(FaceNumber)
                 f2.Label7.Refresh()
+                ValXWrite1 = Val(LineData(2)) : ValYWrite1 = Val(LineData(3)) : ValZWrite1 = Val(LineData(4))
+                ValXWrite2 = Val(LineData(5)) : ValYWrite2 = Val(LineData(6)) : ValZWrite2 = Val(LineData(7))
+                ValXWrite3 = Val(LineData(8)) : ValYWrite3 = Val(LineData(9)) : ValZWrite3 = Val(LineData(10))
+                ValXWrite4 = Val(LineData(11)) : ValYWrite4 = Val(LineData(12)) : ValZWrite4 = Val(LineData(13))
                 If Check1.Checked = Looper Then
                     RemoveBowtie1()
                 Else
@@ -614,9 +622,9 @@ MsgBoxerror:
                     Writer.WriteLine("usemtl Ldraw" & Val(LineData(1)))
                 End If
 
-                SepVar1 = Val(LineData(2))
-                SepVar2 = (Val(LineData(3)))
-                SepVar3 = Val(LineData(4))
+                SepVar1 = ValXWrite1
+                SepVar2 = ValYWrite1
+                SepVar3 = ValZWrite1
                 ' Applies placements from the innermost level outward, each as x' = a*x + b*y +
                 ' c*z + x0, with a..i in fields 5 to 13 and x0..z0 in 2 to 4. Level 0 is never
                 ' applied. Example: with identity matrices, x=1 in a part placed at x=20 inside a
@@ -633,11 +641,11 @@ MsgBoxerror:
 
                 Next lintIndex2
                 ' Model-space vertices are written in the order x, -y, -z.
-                Writer.WriteLine("v " & SepVar1 & " " & -SepVar2 & " " & -SepVar3)
+                Writer.WriteLine("v " & SepVar1 * ScaleVar & " " & -SepVar2 * ScaleVar & " " & -SepVar3 * ScaleVar)
 
-                SepVar1 = Val(LineData(5))
-                SepVar2 = (Val(LineData(6)))
-                SepVar3 = Val(LineData(7))
+                SepVar1 = ValXWrite2
+                SepVar2 = ValYWrite2
+                SepVar3 = ValZWrite2
                 For lintIndex2 = CurrentFile To 1 Step -1
 
                     Tran = PartScalePrev(lintIndex2)
@@ -649,11 +657,11 @@ MsgBoxerror:
                     SepVar3 = SepVar6
 
                 Next lintIndex2
-                Writer.WriteLine("v " & SepVar1 & " " & -SepVar2 & " " & -SepVar3)
+                Writer.WriteLine("v " & SepVar1 * ScaleVar & " " & -SepVar2 * ScaleVar & " " & -SepVar3 * ScaleVar)
 
-                SepVar1 = Val(LineData(8))
-                SepVar2 = (Val(LineData(9)))
-                SepVar3 = Val(LineData(10))
+                SepVar1 = ValXWrite3
+                SepVar2 = ValYWrite3
+                SepVar3 = ValZWrite3
                 For lintIndex2 = CurrentFile To 1 Step -1
 
                     Tran = PartScalePrev(lintIndex2)
@@ -665,11 +673,11 @@ MsgBoxerror:
                     SepVar3 = SepVar6
 
                 Next lintIndex2
-                Writer.WriteLine("v " & SepVar1 & " " & -SepVar2 & " " & -SepVar3)
+                Writer.WriteLine("v " & SepVar1 * ScaleVar & " " & -SepVar2 * ScaleVar & " " & -SepVar3 * ScaleVar)
 
-                SepVar1 = Val(LineData(11))
-                SepVar2 = (Val(LineData(12)))
-                SepVar3 = Val(LineData(13))
+                SepVar1 = ValXWrite4
+                SepVar2 = ValYWrite4
+                SepVar3 = ValZWrite4
                 For lintIndex2 = CurrentFile To 1 Step -1
 
                     Tran = PartScalePrev(lintIndex2)
@@ -681,7 +689,7 @@ MsgBoxerror:
                     SepVar3 = SepVar6
 
                 Next lintIndex2
-                Writer.WriteLine("v " & SepVar1 & " " & -SepVar2 & " " & -SepVar3)
+                Writer.WriteLine("v " & SepVar1 * ScaleVar & " " & -SepVar2 * ScaleVar & " " & -SepVar3 * ScaleVar)
 
                 Writer.WriteLine("f " & Vorder & " " & (Vorder + 1) & " " & (Vorder + 2) & " " & (Vorder + 3))
                 Vorder = Vorder + 4
@@ -725,7 +733,7 @@ MsgBoxerror:
                     SepVar3 = SepVar6
 
                 Next lintIndex2
-                Writer.WriteLine("v " & SepVar1 & " " & -SepVar2 & " " & -SepVar3)
+                Writer.WriteLine("v " & SepVar1 * ScaleVar & " " & -SepVar2 * ScaleVar & " " & -SepVar3 * ScaleVar)
 
                 SepVar1 = Val(LineData(5))
                 SepVar2 = (Val(LineData(6)))
@@ -741,7 +749,7 @@ MsgBoxerror:
                     SepVar3 = SepVar6
 
                 Next lintIndex2
-                Writer.WriteLine("v " & SepVar1 & " " & -SepVar2 & " " & -SepVar3)
+                Writer.WriteLine("v " & SepVar1 * ScaleVar & " " & -SepVar2 * ScaleVar & " " & -SepVar3 * ScaleVar)
 
                 SepVar1 = Val(LineData(8))
                 SepVar2 = (Val(LineData(9)))
@@ -757,7 +765,7 @@ MsgBoxerror:
                     SepVar3 = SepVar6
 
                 Next lintIndex2
-                Writer.WriteLine("v " & SepVar1 & " " & -SepVar2 & " " & -SepVar3)
+                Writer.WriteLine("v " & SepVar1 * ScaleVar & " " & -SepVar2 * ScaleVar & " " & -SepVar3 * ScaleVar)
                 Writer.WriteLine("f " & Vorder & " " & (Vorder + 1) & " " & (Vorder + 2) & " ")
                 Vorder = Vorder + 3
             End If
@@ -790,7 +798,7 @@ MsgBoxerror:
                 ReDim Preserve oFileArray(CurrentFile + 1)
                 If Filepath = "" Then
                     If Not Ignoreerror.Checked Then
-                        GoTo MsgBoxerror
+                        Err.Raise(53)
                     End If
                 Else
                     oReadArray(CurrentFile) = OpenText(Filepath)
@@ -812,6 +820,8 @@ Finish:
         Exit Sub
 MsgBoxerror:
         MsgBox("I'm sorry but I looked for " & LineData(14) & " At libary parts directories, then at directories of both Import file and export directories. (" & Err.Description & " ) ")
+        ' The level that failed to open is given up, so the caller closes this file's reader.
+        CurrentFile = CurrentFile - 1
         Resume Finish
     End Sub
 
@@ -1073,14 +1083,14 @@ ErrorReturn:
         Opener.Filter = "Ldraw Program|LDRAW.EXE"
         Opener.ShowDialog()
         If Opener.FileName <> "" Then
-            ' text3 keeps the trailing backslash, which Findpart relies on when it appends p\,
+            ' text3 keeps the trailing separator, which Findpart relies on when it appends p\,
             ' parts\ and models\.
             text3.Text = KillFilename(Opener.FileName)
         End If
     End Sub
     ''' <summary>
-    ''' Returns the path up to and including the last backslash, e.g. C:\lib\LDRAW.EXE gives
-    ''' C:\lib\. A string with no backslash gives an empty string.
+    ''' Returns the path up to and including the last backslash or slash, e.g. C:\lib\LDRAW.EXE
+    ''' gives C:\lib\ and /lib/LDRAW.EXE gives /lib/. A string with neither gives an empty string.
     ''' </summary>
     Function KillFilename(ByVal DirandFile)
         Dim directoryLen As Integer
@@ -1090,7 +1100,7 @@ ErrorReturn:
 
 
         For lintIndex = Len(DirandFile) To 1 Step -1
-            If (directoryLen = 0) And (Mid(DirandFile, lintIndex, 1) = "\") Then
+            If (directoryLen = 0) And (Mid(DirandFile, lintIndex, 1) = "\" Or Mid(DirandFile, lintIndex, 1) = "/") Then
                 directoryLen = lintIndex
             End If
         Next
@@ -1117,14 +1127,15 @@ ErrorReturn:
     End Function
 
     ''' <summary>
-    ''' Returns the text after the last backslash, e.g. C:\lib\parts\3001.dat gives 3001.dat.
+    ''' Returns the text after the last backslash or slash, e.g. C:\lib\parts\3001.dat or
+    ''' /lib/parts/3001.dat gives 3001.dat.
     ''' </summary>
     Function Killdir(ByVal DirandFile)
         Dim directoryLen As Integer
         Dim lintIndex
         directoryLen = 0
         For lintIndex = Len(DirandFile) To 1 Step -1
-            If (directoryLen = 0) And (Mid(DirandFile, lintIndex, 1) = "\") Then
+            If (directoryLen = 0) And (Mid(DirandFile, lintIndex, 1) = "\" Or Mid(DirandFile, lintIndex, 1) = "/") Then
                 directoryLen = lintIndex + 1
             End If
         Next
@@ -1175,7 +1186,7 @@ ErrorReturn:
     End Function
 
     ''' <summary>
-    ''' Missing settings default to unchecked boxes and no unit option selected. CInt and CBool
+    ''' Missing settings default to unchecked boxes and the LDraw unit selected. CInt and CBool
     ''' raise an error on a stored value they cannot convert.
     ''' </summary>
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -1206,7 +1217,7 @@ ErrorReturn:
         Itemp = GetSetting("Dat2Obj", "Defaults", "Set8", CStr(0))
         Ignoreerror.CheckState = CInt(Itemp)
 
-        Itemp = GetSetting("Dat2Obj", "Defaults", "Scale1", CStr(False))
+        Itemp = GetSetting("Dat2Obj", "Defaults", "Scale1", CStr(True))
         option1.Checked = CBool(Itemp)
         Itemp = GetSetting("Dat2Obj", "Defaults", "Scale2", CStr(False))
         option2.Checked = CBool(Itemp)

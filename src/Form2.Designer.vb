@@ -11,20 +11,20 @@ Partial Public Class Form2
 	End Sub
 	'Required by the Windows Form Designer
 	Private components As System.ComponentModel.IContainer
-	Friend WithEvents Label1 As System.Windows.Forms.Label
-	Friend WithEvents Label2 As System.Windows.Forms.Label
-	Friend WithEvents Label6 As System.Windows.Forms.Label
-	Friend WithEvents Label7 As System.Windows.Forms.Label
+	Friend WithEvents Label1 As ProgressLabel
+	Friend WithEvents Label2 As ProgressLabel
+	Friend WithEvents Label6 As ProgressLabel
+	Friend WithEvents Label7 As ProgressLabel
 	Friend WithEvents Command1 As System.Windows.Forms.Button
 	Friend WithEvents Command2 As System.Windows.Forms.Button
 	'NOTE: The following procedure is required by the Windows Form Designer
 	'It can be modified using the Windows Form Designer.
 	'Do not modify it using the code editor.
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-		Me.Label1 = New System.Windows.Forms.Label
-		Me.Label2 = New System.Windows.Forms.Label
-		Me.Label6 = New System.Windows.Forms.Label
-		Me.Label7 = New System.Windows.Forms.Label
+		Me.Label1 = New ProgressLabel
+		Me.Label2 = New ProgressLabel
+		Me.Label6 = New ProgressLabel
+		Me.Label7 = New ProgressLabel
 		Me.Command1 = New System.Windows.Forms.Button
 		Me.Command2 = New System.Windows.Forms.Button
 		Me.SuspendLayout()
