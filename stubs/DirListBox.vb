@@ -33,6 +33,8 @@ Public Class DirListBox
                 Items.Add(subfolder.Name)
             Next
             currentPath = folder.FullName
+            ' As on Windows, only a root keeps its trailing separator.
+            If folder.Parent IsNot Nothing Then currentPath = currentPath.TrimEnd(IO.Path.DirectorySeparatorChar)
             RaiseEvent Change(Me, EventArgs.Empty)
         End Set
     End Property

@@ -71,13 +71,16 @@ Friend Module Helpers
     End Function
 
     ''' <summary>
-    ''' Clicks the button on the first tick of a timer, while the click in progress pumps messages.
+    ''' Clicks the button on the first tick of a timer after its window is shown, while the click
+    ''' in progress pumps messages.
     ''' </summary>
     Function ClickSoon(button As Windows.Forms.Button) As Windows.Forms.Timer
         Dim timer As New Windows.Forms.Timer With {.Interval = 1}
         AddHandler timer.Tick, Sub()
-                                   timer.Stop()
-                                   button.PerformClick()
+                                   If button.CanSelect Then
+                                       timer.Stop()
+                                       button.PerformClick()
+                                   End If
                                End Sub
         timer.Start()
         Return timer
