@@ -16,6 +16,23 @@ Public Class DriveListBox
         Next
     End Sub
 
+    Private selectionChanged As Boolean
+
+    Protected Overrides Sub OnSelectedIndexChanged(e As EventArgs)
+        selectionChanged = True
+        MyBase.OnSelectedIndexChanged(e)
+    End Sub
+
+    ''' <summary>
+    ''' Choosing the drive that is already selected raises SelectedIndexChanged too, so that a
+    ''' machine with one drive can still go to its root.
+    ''' </summary>
+    Protected Overrides Sub OnSelectionChangeCommitted(e As EventArgs)
+        MyBase.OnSelectionChangeCommitted(e)
+        If Not selectionChanged Then MyBase.OnSelectedIndexChanged(e)
+        selectionChanged = False
+    End Sub
+
     ''' <summary>
     ''' The selected drive. A name that is not listed leaves the selection as it is.
     ''' </summary>
