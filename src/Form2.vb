@@ -27,11 +27,7 @@ Partial Public Class Form2
 	''' paints it, since two threads painting at once crash Mono's drawing library.
 	''' </summary>
 	Public Overrides Sub Refresh()
-		If InvokeRequired Then
-			Invoke(New MethodInvoker(AddressOf MyBase.Refresh))
-		Else
-			MyBase.Refresh()
-		End If
+		ProgressLabel.OnOwnThread(Me, AddressOf MyBase.Refresh)
 	End Sub
 
 	Private Sub Form2_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
@@ -52,11 +48,7 @@ Public Class ProgressLabel
 			Return MyBase.Text
 		End Get
 		Set(ByVal Value As String)
-			If InvokeRequired Then
-				Invoke(New Action(Of String)(AddressOf SetText), Value)
-			Else
-				MyBase.Text = Value
-			End If
+			OnOwnThread(Me, Sub() SetText(Value))
 		End Set
 	End Property
 
@@ -65,10 +57,17 @@ Public Class ProgressLabel
 	End Sub
 
 	Public Overrides Sub Refresh()
-		If InvokeRequired Then
-			Invoke(New MethodInvoker(AddressOf MyBase.Refresh))
+		OnOwnThread(Me, AddressOf MyBase.Refresh)
+	End Sub
+
+	''' <summary>
+	''' Runs the work on the thread that owns the control, waiting for it.
+	''' </summary>
+	Friend Shared Sub OnOwnThread(ByVal Owner As System.Windows.Forms.Control, ByVal Work As MethodInvoker)
+		If Owner.InvokeRequired Then
+			Owner.Invoke(Work)
 		Else
-			MyBase.Refresh()
+			Work()
 		End If
 	End Sub
 End Class
