@@ -463,20 +463,20 @@ Public Class Form1
                 Writer.WriteLine("usemtl Ldraw" & LineData(1))
 
 
-                ' Each face writes its own vertices, in the order x, -z, y, and no vertex is
-                ' shared between faces.
+                ' Each face writes its own vertices, in the order x, -y, -z as SubPart writes
+                ' them, and no vertex is shared between faces.
                 Writer.Write("v " & ValXWrite1 * ScaleVar)
-                Writer.Write(" " & (-ValZWrite1) * ScaleVar)
-                Writer.WriteLine(" " & ValYWrite1 * ScaleVar)
+                Writer.Write(" " & (-ValYWrite1) * ScaleVar)
+                Writer.WriteLine(" " & (-ValZWrite1) * ScaleVar)
                 Writer.Write("v " & ValXWrite2 * ScaleVar)
-                Writer.Write(" " & (-ValZWrite2) * ScaleVar)
-                Writer.WriteLine(" " & ValYWrite2 * ScaleVar)
+                Writer.Write(" " & (-ValYWrite2) * ScaleVar)
+                Writer.WriteLine(" " & (-ValZWrite2) * ScaleVar)
                 Writer.Write("v " & ValXWrite3 * ScaleVar)
-                Writer.Write(" " & (-ValZWrite3) * ScaleVar)
-                Writer.WriteLine(" " & ValYWrite3 * ScaleVar)
+                Writer.Write(" " & (-ValYWrite3) * ScaleVar)
+                Writer.WriteLine(" " & (-ValZWrite3) * ScaleVar)
                 Writer.Write("v " & ValXWrite4 * ScaleVar)
-                Writer.Write(" " & (-ValZWrite4) * ScaleVar)
-                Writer.WriteLine(" " & ValYWrite4 * ScaleVar)
+                Writer.Write(" " & (-ValYWrite4) * ScaleVar)
+                Writer.WriteLine(" " & (-ValZWrite4) * ScaleVar)
                 ' OBJ indices are 1-based and count every v line in the file. The first quad is
                 ' therefore f 1 2 3 4, and a triangle after it is f 5 6 7.
                 Writer.WriteLine("f " & Vorder & " " & (Vorder + 1) & " " & (Vorder + 2) & " " & (Vorder + 3))
@@ -498,14 +498,14 @@ Public Class Form1
                 Writer.WriteLine("usemtl Ldraw" & LineData(1))
 
                 Writer.Write("v " & Val(LineData(2)) * ScaleVar)
-                Writer.Write(" " & (-(Val(LineData(4)))) * ScaleVar)
-                Writer.WriteLine(" " & Val(LineData(3)) * ScaleVar)
+                Writer.Write(" " & (-(Val(LineData(3)))) * ScaleVar)
+                Writer.WriteLine(" " & (-(Val(LineData(4)))) * ScaleVar)
                 Writer.Write("v " & Val(LineData(5)) * ScaleVar)
-                Writer.Write(" " & (-(Val(LineData(7)))) * ScaleVar)
-                Writer.WriteLine(" " & Val(LineData(6)) * ScaleVar)
+                Writer.Write(" " & (-(Val(LineData(6)))) * ScaleVar)
+                Writer.WriteLine(" " & (-(Val(LineData(7)))) * ScaleVar)
                 Writer.Write("v " & Val(LineData(8)) * ScaleVar)
-                Writer.Write(" " & (-(Val(LineData(10)))) * ScaleVar)
-                Writer.WriteLine(" " & Val(LineData(9)) * ScaleVar)
+                Writer.Write(" " & (-(Val(LineData(9)))) * ScaleVar)
+                Writer.WriteLine(" " & (-(Val(LineData(10)))) * ScaleVar)
                 Writer.WriteLine("f " & Vorder & " " & (Vorder + 1) & " " & (Vorder + 2) & " ")
                 Vorder = Vorder + 3
             End If
@@ -518,7 +518,12 @@ Public Class Form1
                 Filepath = Findpart(LineData(14))
                 CurrentFile = CurrentFile + 1
                 ReDim Preserve PrevColor(CurrentFile)
-                PrevColor(CurrentFile) = LineData(1)
+                ' A part in colour 16 or 24 takes the top level's fixed 14, as the faces above do.
+                If LineData(1) = 16 Or LineData(1) = 24 Then
+                    PrevColor(CurrentFile) = 14
+                Else
+                    PrevColor(CurrentFile) = LineData(1)
+                End If
                 ReDim Preserve PartScalePrev(CurrentFile)
                 PartScalePrev(CurrentFile) = LineData
 
@@ -1025,6 +1030,8 @@ MsgBoxerror1:
         MsgBox(Text1.Text & " " & Err.Description)
         Resume ErrorReturn
 MsgBoxerror2:
+        ' The input was opened before the output failed, so it is closed here.
+        oReadArray(0).Close()
         MsgBox(Text2.Text & " " & Err.Description)
         Resume ErrorReturn
 
@@ -1061,8 +1068,7 @@ ErrorReturn:
     Private Sub Command3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command3.Click
         Opener.Title = "Input File"
         Opener.Filter = "Ldraw|*.dat;*.ldr"
-        Opener.ShowDialog()
-        If Opener.FileName <> "" Then
+        If Opener.ShowDialog() = DialogResult.OK And Opener.FileName <> "" Then
             Text1.Text = Opener.FileName
         End If
         ' The output name defaults to the input path with its extension replaced, e.g.
@@ -1070,8 +1076,7 @@ ErrorReturn:
         Saver.FileName = KillFileExt(Text1.Text) & ".Obj"
         Saver.Title = "Output File"
         Saver.Filter = "Wavefront|*.Obj"
-        Saver.ShowDialog()
-        If Saver.FileName <> "" Then
+        If Saver.ShowDialog() = DialogResult.OK And Saver.FileName <> "" Then
             Text2.Text = Saver.FileName
         End If
 
@@ -1081,8 +1086,7 @@ ErrorReturn:
         Opener.FileName = "LDRAW.EXE"
         Opener.Title = "LDraw Directory"
         Opener.Filter = "Ldraw Program|LDRAW.EXE"
-        Opener.ShowDialog()
-        If Opener.FileName <> "" Then
+        If Opener.ShowDialog() = DialogResult.OK And Opener.FileName <> "" Then
             ' text3 keeps the trailing separator, which Findpart relies on when it appends p\,
             ' parts\ and models\.
             text3.Text = KillFilename(Opener.FileName)
@@ -1144,7 +1148,9 @@ ErrorReturn:
     End Function
 
     Private Sub Command6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command6.Click
-        ' Opens f3 with its two folder lists set to the folders of the input and output files.
+        ' Opens f3 with its two folder lists set to the folders of the input and output files; a
+        ' folder that does not exist leaves its list as it was.
+        On Error Resume Next
         f3.Dir1.Path = KillFilename(Text1.Text)
         f3.Dir2.Path = KillFilename(Text2.Text)
         Me.Hide()

@@ -12,7 +12,9 @@ Partial Public Class Form3
 	End Sub
 	
 	Private Sub command1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles command1.Click
-		' Queued entries are full paths built from the folder shown in File1.
+		' Queued entries are full paths built from the folder shown in File1; with no file
+		' selected there is nothing to queue.
+		If File1.SelectedIndex < 0 Then Exit Sub
 		List1.Items.Add(File1.Path & "\" & File1.SelectedItem)
 		Dim FileIndex
 		FileIndex = File1.SelectedIndex
@@ -93,6 +95,7 @@ Dear:
 		File1.Path = Dir1.Path
 	End Sub
 	Private Sub File1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles File1.DoubleClick
+		If File1.SelectedIndex < 0 Then Exit Sub
 		List1.Items.Add(File1.Path & "\" & File1.SelectedItem)
 	End Sub
 	

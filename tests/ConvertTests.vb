@@ -6,11 +6,13 @@ Public Class ConvertTests
     <Fact>
     Public Sub ConvertWritesFacesWithInheritedColoursAndPlacedVertices()
         Dim expected = {"# Converted by LdrDat2Obj", "mtllib Legocolors.mtl",
-            "usemtl Ldraw14", "v 0 0 0", "v 1 0 0", "v 1 0 1", "v 0 0 1", "f 1 2 3 4",
-            "usemtl Ldraw2", "v 0 0 0", "v 1 0 0", "v 0 0 1", "f 5 6 7 ",
+            "usemtl Ldraw14", "v 0 0 0", "v 1 0 0", "v 1 -1 0", "v 0 -1 0", "f 1 2 3 4",
+            "usemtl Ldraw2", "v 0 0 0", "v 1 0 0", "v 0 -1 0", "f 5 6 7 ",
             "usemtl Ldraw1", "v 20 -5 0", "v 21 -5 0", "v 20 -6 0", "f 8 9 10 ",
             "usemtl Ldraw4", "v 20 -5 -10", "v 22 -5 -10", "v 22 -7 -10", "v 20 -7 -10", "f 11 12 13 14"}
         Assert.Equal(expected, Convert(Model))
+        ' A part placed in colour 16 takes the top level's 14, as the model's own faces do.
+        Assert.Equal({"usemtl Ldraw14", "usemtl Ldraw4"}, Convert("1 16 0 0 0 1 0 0 0 1 0 0 0 1 brick.dat").Where(Function(line) line.StartsWith("usemtl")))
         Assert.True(f1.Visible)
         Assert.False(f2.Visible)
     End Sub
@@ -18,19 +20,19 @@ Public Class ConvertTests
     <Fact>
     Public Sub MillimetresScaleEveryVertex()
         f1.option2.Checked = True
-        Dim expected = {"v 0 0 0", "v 0.4 0 0", "v 0.4 0 0.4", "v 0 0 0.4", "v 0 0 0", "v 0.4 0 0", "v 0 0 0.4",
+        Dim expected = {"v 0 0 0", "v 0.4 0 0", "v 0.4 -0.4 0", "v 0 -0.4 0", "v 0 0 0", "v 0.4 0 0", "v 0 -0.4 0",
             "v 8 -2 0", "v 8.4 -2 0", "v 8 -2.4 0", "v 8 -2 -4", "v 8.8 -2 -4", "v 8.8 -2.8 -4", "v 8 -2.8 -4"}
         Assert.Equal(expected, Vertices(Convert(Model)))
     End Sub
 
     ''' <summary>
-    ''' A quad whose edges A-B and C-D cross, at the top level (x, -z, y) and in a placed part
-    ''' (x, -y, -z).
+    ''' A quad whose edges A-B and C-D cross, at the top level and in a placed part, both written
+    ''' as x, -y, -z.
     ''' </summary>
     <Theory>
-    <InlineData("", "v 0 0 0|v 1 0 1|v 1 0 0|v 0 0 1|v 0 0 0|v 1 -1 0|v 1 0 0|v 0 -1 0")>
-    <InlineData("Check1", "v 0 0 1|v 1 0 1|v 1 0 0|v 0 0 0|v 0 -1 0|v 1 -1 0|v 1 0 0|v 0 0 0")>
-    <InlineData("Check6", "v 0 0 1|v 1 0 1|v 1 0 0|v 0 0 0|v 0 -1 0|v 1 -1 0|v 1 0 0|v 0 0 0")>
+    <InlineData("", "v 0 0 0|v 1 -1 0|v 1 0 0|v 0 -1 0|v 0 0 0|v 1 -1 0|v 1 0 0|v 0 -1 0")>
+    <InlineData("Check1", "v 0 -1 0|v 1 -1 0|v 1 0 0|v 0 0 0|v 0 -1 0|v 1 -1 0|v 1 0 0|v 0 0 0")>
+    <InlineData("Check6", "v 0 -1 0|v 1 -1 0|v 1 0 0|v 0 0 0|v 0 -1 0|v 1 -1 0|v 1 0 0|v 0 0 0")>
     Public Sub BowtieMethodsReorderACrossedQuad(method As String, expected As String)
         If method = "Check1" Then f1.Check1.Checked = True
         If method = "Check6" Then f1.Check6.Checked = True
