@@ -369,21 +369,20 @@ Public Class Form1
     ''' </summary>
     Sub ParentPart()
         Dim lintIndex As Object
-        Dim Looper As Boolean = True
         StepNumber = 1
         f2.Refresh()
         ' Peek returns -1 at end of stream. stopprocess is checked once per line, so a stop
         ' request takes effect before the next line at every nesting level.
         Do While oReadArray(CurrentFile).Peek > -1
-            If stopprocess = Looper Then Exit Do
+            If stopprocess Then Exit Do
             Dim strLine As String = oReadArray(CurrentFile).ReadLine
             LineNumber = LineNumber + 1
-            If Check2.Checked = Looper Then
+            If Check2.Checked Then
                 ' Str keeps a leading sign space for positive numbers, so names come out as "L 12"
                 ' or "S 3".
                 LayerVar = "L" & Str(LineNumber)
             End If
-            If Check3.Checked = Looper Then
+            If Check3.Checked Then
                 LayerVar = "S" & Str(StepNumber)
             End If
 
@@ -442,10 +441,10 @@ Public Class Form1
                 ValXWrite2 = Val(LineData(5)) : ValYWrite2 = Val(LineData(6)) : ValZWrite2 = Val(LineData(7))
                 ValXWrite3 = Val(LineData(8)) : ValYWrite3 = Val(LineData(9)) : ValZWrite3 = Val(LineData(10))
                 ValXWrite4 = Val(LineData(11)) : ValYWrite4 = Val(LineData(12)) : ValZWrite4 = Val(LineData(13))
-                If Check1.Checked = Looper Then
+                If Check1.Checked Then
                     RemoveBowtie1()
                 Else
-                    If Check6.Checked = Looper Then
+                    If Check6.Checked Then
                         RemoveBowtie2()
                     End If
                 End If
@@ -568,9 +567,8 @@ MsgBoxerror:
     Sub SubPart()
         Dim lintIndex As Object
         Dim lintIndex2 As Object
-        Dim Looper As Boolean = True
         Do While oReadArray(CurrentFile).Peek > -1
-            If stopprocess = Looper Then Exit Do
+            If stopprocess Then Exit Do
             Dim strLine As String = oReadArray(CurrentFile).ReadLine
             LineData = Split(strLine, " ")
             Dim SepVar1 As Object
@@ -606,10 +604,10 @@ MsgBoxerror:
                 ValXWrite2 = Val(LineData(5)) : ValYWrite2 = Val(LineData(6)) : ValZWrite2 = Val(LineData(7))
                 ValXWrite3 = Val(LineData(8)) : ValYWrite3 = Val(LineData(9)) : ValZWrite3 = Val(LineData(10))
                 ValXWrite4 = Val(LineData(11)) : ValYWrite4 = Val(LineData(12)) : ValZWrite4 = Val(LineData(13))
-                If Check1.Checked = Looper Then
+                If Check1.Checked Then
                     RemoveBowtie1()
                 Else
-                    If Check6.Checked = Looper Then
+                    If Check6.Checked Then
                         RemoveBowtie2()
                     End If
                 End If
@@ -706,10 +704,10 @@ MsgBoxerror:
                 FaceNumber = FaceNumber + 1
                 f2.Label7.Text = "Face #" + Str(FaceNumber)
                 f2.Label7.Refresh()
-                If Check1.Checked = Looper Then
+                If Check1.Checked Then
                     RemoveBowtie1()
                 Else
-                    If Check6.Checked = Looper Then
+                    If Check6.Checked Then
                         RemoveBowtie2()
                     End If
                 End If
@@ -781,7 +779,7 @@ MsgBoxerror:
                 ' Stud removal tests only nested references, so those in the top-level file are
                 ' always kept. Any name containing stu matches, which includes every name
                 ' containing stud.
-                If studs.Checked = Looper Then
+                If studs.Checked Then
                     If InStr(1, LineData(14), "stud") Or InStr(1, LineData(14), "stu") Then
                         GoTo skip
                     End If
@@ -927,9 +925,7 @@ MsgBoxerror:
     ''' that handler acts only when its own box is checked, so the two cannot loop.
     ''' </summary>
     Private Sub Check1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Check1.CheckedChanged
-        Dim Looper As Boolean
-        Looper = True
-        If Check1.Checked = Looper Then Check6.Checked = Not (Looper)
+        If Check1.Checked Then Check6.Checked = False
     End Sub
 
     ''' <summary>
@@ -937,26 +933,20 @@ MsgBoxerror:
     ''' options.
     ''' </summary>
     Private Sub Check2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Check2.CheckedChanged
-        Dim Looper As Boolean
-        Looper = True
-        If Check2.Checked = Looper And Check3.Checked = Looper Then
-            Check3.Checked = Not (Looper)
+        If Check2.Checked And Check3.Checked Then
+            Check3.Checked = False
         End If
     End Sub
 
     Private Sub Check3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Check3.CheckedChanged
-        Dim Looper As Boolean
-        Looper = True
-        If Check3.Checked = Looper And Check2.Checked = Looper Then
-            Check2.Checked = Not (Looper)
+        If Check3.Checked And Check2.Checked Then
+            Check2.Checked = False
         End If
     End Sub
 
 
     Private Sub Check6_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Check6.CheckedChanged
-        Dim Looper As Boolean
-        Looper = True
-        If Check6.Checked = Looper Then Check1.Checked = Not (Looper)
+        If Check6.Checked Then Check1.Checked = False
     End Sub
 
     ''' <summary>
@@ -980,19 +970,17 @@ MsgBoxerror:
     ''' converts. Every exit through ErrorReturn resets Processing and stopprocess.
     ''' </summary>
     Sub ConvertObj()
-        Dim Looper As Boolean
-        Looper = True
         Processing = True
         CurrentFile = 0
 
         ' If no unit option is checked, ScaleVar keeps whatever value it had.
-        If option1.Checked = Looper Then
+        If option1.Checked Then
             ScaleVar = 1
         End If
-        If option2.Checked = Looper Then
+        If option2.Checked Then
             ScaleVar = 0.4
         End If
-        If option3.Checked = Looper Then
+        If option3.Checked Then
             ScaleVar = 1 / 63.5
         End If
 
@@ -1247,14 +1235,12 @@ ErrorReturn:
     ''' timer is enabled from startup.
     ''' </summary>
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        Dim Looper As Boolean
-        Looper = True
-        If Processing = Looper Then
-            f1.command1.Enabled = Not (Looper)
-            f3.Command3.Enabled = Not (Looper)
+        If Processing Then
+            f1.command1.Enabled = False
+            f3.Command3.Enabled = False
         Else
-            f1.command1.Enabled = Looper
-            f3.Command3.Enabled = Looper
+            f1.command1.Enabled = True
+            f3.Command3.Enabled = True
         End If
     End Sub
 
