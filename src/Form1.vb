@@ -130,7 +130,7 @@ Public Class Form1
             ' If edges 4-1 and 2-3 cross, the vertex order runs along the diagonals, and swapping
             ' vertices 1 and 2 makes them outer edges again. Example: square corners given as A B
             ' D C become B A D C.
-            If NumberCrunch(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
+            If SegmentsCross(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
                 TempVar = ValXWrite1
                 ValXWrite1 = ValXWrite2
                 ValXWrite2 = TempVar
@@ -143,7 +143,7 @@ Public Class Form1
             Else
                 ' Here edges 1-2 and 4-3 cross, and swapping vertices 1 and 4 restores the
                 ' outline. Example: A C B D becomes D C B A.
-                If NumberCrunch(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
+                If SegmentsCross(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
                     TempVar = ValXWrite1
                     ValXWrite1 = ValXWrite4
                     ValXWrite4 = TempVar
@@ -167,7 +167,7 @@ Public Class Form1
             SepVar32 = ValZWrite3
             SepVar41 = ValXWrite4
             SepVar42 = ValZWrite4
-            If NumberCrunch(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
+            If SegmentsCross(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
                 TempVar = ValXWrite1
                 ValXWrite1 = ValXWrite2
                 ValXWrite2 = TempVar
@@ -178,7 +178,7 @@ Public Class Form1
                 ValZWrite1 = ValZWrite2
                 ValZWrite2 = TempVar
             Else
-                If NumberCrunch(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
+                If SegmentsCross(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
                     TempVar = ValXWrite1
                     ValXWrite1 = ValXWrite4
                     ValXWrite4 = TempVar
@@ -200,7 +200,7 @@ Public Class Form1
             SepVar32 = ValYWrite3
             SepVar41 = ValXWrite4
             SepVar42 = ValYWrite4
-            If NumberCrunch(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
+            If SegmentsCross(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
                 TempVar = ValXWrite1
                 ValXWrite1 = ValXWrite2
                 ValXWrite2 = TempVar
@@ -211,7 +211,7 @@ Public Class Form1
                 ValZWrite1 = ValZWrite2
                 ValZWrite2 = TempVar
             Else
-                If NumberCrunch(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
+                If SegmentsCross(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
                     TempVar = ValXWrite1
                     ValXWrite1 = ValXWrite4
                     ValXWrite4 = TempVar
@@ -253,7 +253,7 @@ Public Class Form1
         SepVar32 = ValYWrite3
         SepVar41 = ValZWrite4
         SepVar42 = ValYWrite4
-        If NumberCrunch(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
+        If SegmentsCross(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
 
             TempVar = ValXWrite1
             ValXWrite1 = ValXWrite2
@@ -267,7 +267,7 @@ Public Class Form1
 
         Else
 
-            If NumberCrunch(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
+            If SegmentsCross(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
 
                 TempVar = ValXWrite1
                 ValXWrite1 = ValXWrite4
@@ -292,7 +292,7 @@ Public Class Form1
         SepVar32 = ValZWrite3
         SepVar41 = ValXWrite4
         SepVar42 = ValZWrite4
-        If NumberCrunch(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
+        If SegmentsCross(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
 
             TempVar = ValXWrite1
             ValXWrite1 = ValXWrite2
@@ -306,7 +306,7 @@ Public Class Form1
 
         Else
 
-            If NumberCrunch(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
+            If SegmentsCross(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
 
                 TempVar = ValXWrite1
                 ValXWrite1 = ValXWrite4
@@ -329,7 +329,7 @@ Public Class Form1
         SepVar32 = ValYWrite3
         SepVar41 = ValXWrite4
         SepVar42 = ValYWrite4
-        If NumberCrunch(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
+        If SegmentsCross(SepVar11, SepVar12, SepVar41, SepVar42, SepVar21, SepVar22, SepVar31, SepVar32) Then
 
             TempVar = ValXWrite1
             ValXWrite1 = ValXWrite2
@@ -343,7 +343,7 @@ Public Class Form1
 
         Else
 
-            If NumberCrunch(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
+            If SegmentsCross(SepVar11, SepVar12, SepVar21, SepVar22, SepVar41, SepVar42, SepVar31, SepVar32) Then
 
                 TempVar = ValXWrite1
                 ValXWrite1 = ValXWrite4
@@ -830,11 +830,11 @@ MsgBoxerror:
 
 
     ''' <summary>
-    ''' NumberCrunch treats (Var1,Var2)-(Var3,Var4) and (Var5,Var6)-(Var7,Var8) as two 2D segments.
+    ''' SegmentsCross treats (Var1,Var2)-(Var3,Var4) and (Var5,Var6)-(Var7,Var8) as two 2D segments.
     ''' It returns True when their lines meet at a point inside both segments' ranges. All bounds
     ''' are inclusive, so touching an end point counts, and parallel lines return False.
     ''' </summary>
-    Function NumberCrunch(ByVal Var1, ByVal Var2, ByVal Var3, ByVal Var4, ByVal Var5, ByVal Var6, ByVal Var7, ByVal Var8)
+    Function SegmentsCross(ByVal Var1, ByVal Var2, ByVal Var3, ByVal Var4, ByVal Var5, ByVal Var6, ByVal Var7, ByVal Var8)
         Dim SepVar1 As Object
         Dim SepVar2 As Object
         Dim SepVar3 As Object
@@ -853,7 +853,7 @@ MsgBoxerror:
         ' A zero determinant means the lines are parallel or the same line, so there is no single
         ' crossing point and the division below could not be done.
         If (SepVar4 * SepVar1 - SepVar3 * SepVar2) = 0 Then
-            NumberCrunch = False
+            SegmentsCross = False
             Exit Function
         End If
         ' SepVar7 is the second coordinate of the crossing point, solved from the two line
@@ -864,7 +864,7 @@ MsgBoxerror:
         ' second coordinates at its ends. A first segment with equal second coordinates always
         ' returns False, even if it crosses.
         If Var4 - Var2 = 0 Then
-            NumberCrunch = False
+            SegmentsCross = False
             Exit Function
         End If
         ' Continuing the example, (1-0)*(2-0)/(2-0)+0 = 1, so the crossing is (1,1). That lies
@@ -914,9 +914,9 @@ MsgBoxerror:
 
 
         If (SepVar8 >= ValX2) And (SepVar8 >= ValZ1) And (SepVar7 >= ValX1) And (SepVar7 >= ValV1) And (SepVar8 <= ValY2) And (SepVar8 <= ValZ2) And (SepVar7 <= ValY1) And (SepVar7 <= ValZ3) Then
-            NumberCrunch = True
+            SegmentsCross = True
         Else
-            NumberCrunch = False
+            SegmentsCross = False
         End If
     End Function
 
