@@ -74,24 +74,24 @@ Partial Public Class Form3
 	Private Sub Drive1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Drive1.SelectedIndexChanged
 		' If the chosen drive cannot be read, setting the path fails and the selection falls back
 		' to drive C:.
-		On Error GoTo Dear
+		On Error GoTo UnreadableDrive
 		Dir1.Path = Drive1.Drive
 		Exit Sub
-Dear: 
+UnreadableDrive:
 		Drive1.Drive = "C:"
 	End Sub
 	Private Sub Drive2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Drive2.SelectedIndexChanged
-		On Error GoTo Dear
+		On Error GoTo UnreadableDrive
 		Dir2.Path = Drive2.Drive
 		Exit Sub
-Dear: 
+UnreadableDrive:
 		Drive2.Drive = "C:"
 	End Sub
 
 	''' <summary>
 	''' Keeps the file list following whichever folder is selected.
 	''' </summary>
-	Private Sub Dir1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Dir1.Change
+	Private Sub Dir1_Change(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Dir1.Change
 		File1.Path = Dir1.Path
 	End Sub
 	Private Sub File1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles File1.DoubleClick
