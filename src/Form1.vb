@@ -870,50 +870,47 @@ MsgBoxerror:
         ' Continuing the example, (1-0)*(2-0)/(2-0)+0 = 1, so the crossing is (1,1). That lies
         ' inside both ranges, so the result is True.
         SepVar8 = (SepVar7 - Var2) * (Var3 - Var1) / (Var4 - Var2) + Var1
-        Dim ValX1 As Object
-        Dim ValY1 As Object
-        Dim ValX2 As Object
-        Dim ValY2 As Object
+        Dim MinSecond1 As Object
+        Dim MaxSecond1 As Object
+        Dim MinFirst1 As Object
+        Dim MaxFirst1 As Object
 
-        Dim ValZ1 As Object
-        Dim ValZ2 As Object
+        Dim MinFirst2 As Object
+        Dim MaxFirst2 As Object
 
-        ' ValX1/ValY1 hold the min and max of the first segment's second coordinates, and
-        ' ValX2/ValY2 its first coordinates. ValV1/ValZ3 and ValZ1/ValZ2 do the same for the
-        ' second segment.
-        ValX1 = Var2
-        ValY1 = Var4
+        MinSecond1 = Var2
+        MaxSecond1 = Var4
         If Var4 < Var2 Then
-            ValX1 = Var4
-            ValY1 = Var2
+            MinSecond1 = Var4
+            MaxSecond1 = Var2
         End If
 
-        ValX2 = Var1
-        ValY2 = Var3
+        MinFirst1 = Var1
+        MaxFirst1 = Var3
         If Var3 < Var1 Then
-            ValX2 = Var3
-            ValY2 = Var1
+            MinFirst1 = Var3
+            MaxFirst1 = Var1
         End If
 
-        Dim ValV1 As Object
-        Dim ValZ3 As Object
+        Dim MinSecond2 As Object
+        Dim MaxSecond2 As Object
 
-        ValV1 = Var6
-        ValZ3 = Var8
+        MinSecond2 = Var6
+        MaxSecond2 = Var8
         If Var8 < Var6 Then
-            ValV1 = Var8
-            ValZ3 = Var6
+            MinSecond2 = Var8
+            MaxSecond2 = Var6
         End If
 
-        ValZ1 = Var5
-        ValZ2 = Var7
+        MinFirst2 = Var5
+        MaxFirst2 = Var7
         If Var7 < Var5 Then
-            ValZ1 = Var7
-            ValZ2 = Var5
+            MinFirst2 = Var7
+            MaxFirst2 = Var5
         End If
 
 
-        If (SepVar8 >= ValX2) And (SepVar8 >= ValZ1) And (SepVar7 >= ValX1) And (SepVar7 >= ValV1) And (SepVar8 <= ValY2) And (SepVar8 <= ValZ2) And (SepVar7 <= ValY1) And (SepVar7 <= ValZ3) Then
+        If (SepVar8 >= MinFirst1) And (SepVar8 >= MinFirst2) And (SepVar7 >= MinSecond1) And (SepVar7 >= MinSecond2) And (SepVar8 <= MaxFirst1) And (SepVar8 <= MaxFirst2) And (SepVar7 <= MaxSecond1) And (SepVar7 <= MaxSecond2) Then
             SegmentsCross = True
         Else
             SegmentsCross = False
